@@ -205,6 +205,9 @@ Public Class mFrmMT1242
         ' This must run during Load. Shown copies the gudt arrays to the dialog and takes the
         ' title from gudt項目Data(0).mstrMemo1.
         Call subXml_画面定義_Read()
+        If IsDisposed Then
+            Exit Sub
+        End If
 
         '店舗範囲設定
         gobjSystm.subシステム_Clear_All()
@@ -229,6 +232,10 @@ Public Class mFrmMT1242
     ''' in the dialog event handlers wired below, and the host closes when the dialog returns.
     ''' </summary>
     Private Sub FrmMT1242_Shown(sender As System.Object, e As System.EventArgs) Handles Me.Shown
+        ' Mono raises Shown even when Load closed the form.
+        If IsDisposed Then
+            Exit Sub
+        End If
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
             AddHandler .Frmプリント範囲_Disp_New_Go, AddressOf gFrmプリント範囲_Disp_New_Go
