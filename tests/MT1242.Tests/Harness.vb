@@ -37,19 +37,39 @@ Public Module Harness
         gFrmモニター明細 = New Frmモニター明細
         gFrmプリント範囲 = New Frmプリント範囲.Frmプリント範囲
         Dim intNext As Integer = 0
+        Dim blnPending As Boolean
         Dim exErr As Exception = Nothing
+        Dim datLast As Date = Now
         Dim tmr As New Timer With {.Interval = 100}
+        ' Mono fires no timer again while its own tick runs, so each step runs from a timer of its own
+        ' and this one goes on ticking in the modal windows a step opens.
         AddHandler tmr.Tick,
             Sub()
-                If intNext >= steps.Length OrElse exErr IsNot Nothing Then Return
-                Dim intMe As Integer = intNext
-                intNext += 1
-                Try
-                    If Not steps(intMe)() AndAlso intNext = intMe + 1 Then intNext = intMe
-                Catch ex As Exception
-                    exErr = ex
+                If exErr Is Nothing AndAlso Now > datLast.AddSeconds(30) Then
+                    exErr = New TimeoutException("step " & intNext & " waited 30 s; open: " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.GetType.Name)))
                     Application.Exit()
-                End Try
+                End If
+                If blnPending OrElse intNext >= steps.Length OrElse exErr IsNot Nothing Then Return
+                Dim intMe As Integer = intNext
+                Dim tmrStep As New Timer With {.Interval = 1}
+                intNext += 1
+                blnPending = True
+                AddHandler tmrStep.Tick,
+                    Sub()
+                        tmrStep.Dispose()
+                        blnPending = False
+                        Try
+                            If steps(intMe)() Then
+                                datLast = Now
+                            ElseIf intNext = intMe + 1 Then
+                                intNext = intMe
+                            End If
+                        Catch ex As Exception
+                            exErr = ex
+                            Application.Exit()
+                        End Try
+                    End Sub
+                tmrStep.Start()
             End Sub
         tmr.Start()
         Main()
