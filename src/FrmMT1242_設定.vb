@@ -34,7 +34,7 @@ Public Class FrmMT1242_設定
     End Sub
 
     Private Sub btn保存_Click(sender As Object, e As EventArgs)
-        Dim objData As Object = New mFrmMT1242.XmlData
+        Dim objData As ValueType = New mFrmMT1242.XmlData
         For Each row As DataGridViewRow In grd定義.Rows
             GetType(mFrmMT1242.XmlData).GetField(row.Cells(0).Value).SetValue(objData, row.Cells(1).Value)
         Next

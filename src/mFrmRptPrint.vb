@@ -39,22 +39,27 @@ Public Class mFrmRptPrint
     End Sub
 
     Private Sub mdoc_PrintPage(sender As Object, e As Printing.PrintPageEventArgs) Handles mdoc.PrintPage
+        ' Mono's printer output places text in points whatever the page unit; there 1/100 inch is
+        ' given as points scaled, which it follows for text and lines alike.
+        If gintPrintType = 2 AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+            e.Graphics.PageUnit = GraphicsUnit.Point
+            e.Graphics.ScaleTransform(0.72, 0.72)
+        End If
         e.HasMorePages = fncPage描画(e.Graphics, mintPage)
         mintPage += 1
     End Sub
 
-    ''' <summary>Each page drawn at 150 dpi onto a Bitmap, the pages written as one PDF.</summary>
+    ''' <summary>Each page drawn onto a Bitmap, the pages written as one PDF.</summary>
     Private Sub subPDF出力(ByVal strFile As String)
         Using pdf As New PdfSharp.Pdf.PdfDocument
             Dim blnMore As Boolean = True
             Dim intPage As Integer = 0
             While blnMore
-                Using bmp As New Bitmap(1240, 1754), stm As New System.IO.MemoryStream
-                    bmp.SetResolution(150, 150)
+                ' A pixel a 1/100 inch, the unit the page is drawn in.
+                Using bmp As New Bitmap(827, 1169), stm As New System.IO.MemoryStream
+                    bmp.SetResolution(100, 100)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
-                        g.PageUnit = GraphicsUnit.Inch
-                        g.PageScale = 0.01
                         blnMore = fncPage描画(g, intPage)
                     End Using
                     bmp.Save(stm, Imaging.ImageFormat.Png)

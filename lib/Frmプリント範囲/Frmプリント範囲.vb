@@ -127,7 +127,7 @@ Public Class Frmプリント範囲
                     Sub()
                         ' Keeps the ticked state of every box of the group in its _Chk field.
                         For Each ctl As Object In gbx.Controls
-                            Dim obj As Object = udt(intG)
+                            Dim obj As ValueType = udt(intG)
                             obj.GetType.GetField("mblnchkNm" & ctl.Tag & "_Chk").SetValue(obj, ctl.Checked)
                             udt(intG) = obj
                         Next

@@ -38,7 +38,7 @@ Public Class ExecuteTests
     Public Sub InRangeModeF12ChangesTheRangeAndAnEmptyRangeNothing()
         Run(Pick(), Key(1))
         File.WriteAllText(DefFile, File.ReadAllText(DefFile, Shift_JIS).Replace("部門*:      　 ,0010,", "部門*:      　 ,0001,"), Shift_JIS)
-        Run(Input("5", "10", "20"), Key(12),
+        Run(NewScreen(), Input("5", "10", "20"), Key(12),
             Input("7", "40", "50"), Key(12), Act(Sub() Assert.Equal("対象部門が設定されていません。", Status)), Key(1))
         Assert.Equal("10:5.00:20261215-20261231,11:5.00:20261215-20261231,12:5.00:20261215-20261231,20:5.00:20261215-20261231", Changed)
     End Sub

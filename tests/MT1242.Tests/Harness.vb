@@ -103,6 +103,11 @@ Public Module Harness
                End Function
     End Function
 
+    ''' <summary>Waits for the new screen of a dialog that opens no picker.</summary>
+    Public Function NewScreen() As Func(Of Boolean)
+        Return Function() gFrmプリント範囲.Visible AndAlso gFrmプリント範囲.txt部門From.Focused
+    End Function
+
     ''' <summary>Ticks the departments cds in the picker and presses OK.</summary>
     Public Function Pick(ParamArray cds() As Integer) As Func(Of Boolean)
         Return OnForm(Of Frmプリント範囲.Frm部門選択)(
