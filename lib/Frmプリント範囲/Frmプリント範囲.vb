@@ -235,8 +235,9 @@ Public Class Frmプリント範囲
         If Not Fkey(intKey) Then
             Exit Sub
         End If
-        If mtxtFrom.Concat(mtxtTo).Contains(ActiveControl) Then
-            sub項目Check(ActiveControl)
+        Dim txt As TextBox = TryCast(ActiveControl, TextBox)
+        If txt IsNot Nothing AndAlso mtxtFrom.Concat(mtxtTo).Contains(txt) Then
+            sub項目Check(txt)
         End If
         RaiseEvent Frmプリント範囲_Out(intKey)
         Select Case intKey

@@ -61,4 +61,18 @@ Public Class DialogTests
             Key(1))
         Assert.Contains("<Xml担当者>00123</Xml担当者>", File.ReadAllText(IniFile, Shift_JIS))
     End Sub
+    <Fact>
+    Public Sub ACheckBoxKeepsItsStateAndTheKeysWorkFromIt()
+        Run(Pick(), Key(1))
+        File.WriteAllText(DefFile, File.ReadAllText(DefFile, Shift_JIS).Replace("Dummy,0,０を印字する", "Dummy,1,０を印字する"), Shift_JIS)
+        Run(Pick(),
+            Act(Sub()
+                    Dim chk As CheckBox = gFrmプリント範囲.Controls.OfType(Of GroupBox).SelectMany(Function(g) g.Controls.OfType(Of CheckBox)).Single
+                    chk.Focus()
+                    GetType(CheckBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(chk, {EventArgs.Empty})
+                    Assert.True(gudtチェックボックス項目Data(2).mblnchkNm1_Chk)
+                End Sub),
+            Key(3),
+            Key(1))
+    End Sub
 End Class
