@@ -245,7 +245,7 @@ Public Class Frmプリント範囲
                 mblnChk_Cancel = True
                 subDisp_New()
             Case 13
-                Dim strTanto As String = InputBox("担当者番号を入力してください。（０－９９９９９）", Text, Format(glngIni担当者, "00000"))
+                Dim strTanto As String = InputBox("担当者番号（０－９９９９９）", Text, Format(glngIni担当者, "00000"))
                 If strTanto Like "#*" AndAlso Not strTanto Like "*[!0-9]*" AndAlso strTanto.Length <= 5 Then
                     glngIni担当者 = CLng(strTanto)
                     CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
