@@ -43,10 +43,6 @@ Public Class OracleTransaction
     Public Sub Commit()
         mtrn.Commit()
     End Sub
-
-    Public Sub Rollback()
-        mtrn.Rollback()
-    End Sub
 End Class
 
 ''' <summary>
@@ -69,10 +65,6 @@ Public Class OracleCommand
 
     Public Function ExecuteNonQuery() As Integer
         Return mcmd.ExecuteNonQuery()
-    End Function
-
-    Public Function ExecuteScalar() As Object
-        Return mcmd.ExecuteScalar()
     End Function
 End Class
 
