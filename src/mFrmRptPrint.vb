@@ -55,11 +55,12 @@ Public Class mFrmRptPrint
             Dim blnMore As Boolean = True
             Dim intPage As Integer = 0
             While blnMore
-                ' A pixel a 1/100 inch, the unit the page is drawn in.
-                Using bmp As New Bitmap(827, 1169), stm As New System.IO.MemoryStream
+                ' 200 dots an inch: 1/100 inch doubled, fonts sized at 100 dpi and doubled with it.
+                Using bmp As New Bitmap(1654, 2338), stm As New System.IO.MemoryStream
                     bmp.SetResolution(100, 100)
                     Using g As Graphics = Graphics.FromImage(bmp)
                         g.Clear(Color.White)
+                        g.ScaleTransform(2, 2)
                         blnMore = fncPage描画(g, intPage)
                     End Using
                     bmp.Save(stm, Imaging.ImageFormat.Png)
