@@ -1038,7 +1038,7 @@ Public Class mFrmMT1242
                             .mstrPGMID = gstrPGMID                'プログラムＩＤ
                         End With
                         ' The first failed update or send step stops the loop. blnRtn then stays
-                        ' False, so neither Commit nor the log lines below are reached.
+                        ' False, so the transaction is rolled back and no log line is written.
                         If .FncSQL_write_Exec_No(.fncBUMON_変更) = False Then
                             blnRtn = False
                             Exit For
@@ -1058,13 +1058,18 @@ Public Class mFrmMT1242
                     End With
                 Next intI
 
-                .CntFP.mcntFPstrMsg = "設定変更終了しました。"
+                If blnRtn = True Then
+                    .CntFP.mcntFPstrMsg = "設定変更終了しました。"
+                Else
+                    .CntFP.mcntFPstrMsg = "設定変更できませんでした。"
+                End If
                 .CntFP.cntsubFP_Disp(5)
                 .CntFP.Refresh()
             End With
 
-            ' Commit and logging happen only when every department succeeded. With an empty
-            ' gintBumon the loop does not run and the commit carries no changes.
+            ' Commit and logging happen only when every department succeeded; otherwise every
+            ' change is rolled back. With an empty gintBumon the loop does not run and the commit
+            ' carries no changes.
             If blnRtn = True Then
 
                 mtrnOracle.Commit()
@@ -1076,6 +1081,8 @@ Public Class mFrmMT1242
                     ' The global is only updated from the dialog on F1 (1257).
                     gobjCommDB.psbログ出力(gstrPGMID & ",部門 :" & Format(gintBumon(intI), "#0") & ",開始日付 :" & Format(gintS_Date, "0000/00/00") & ",終了日付 :" & Format(gintE_Date, "0000/00/00") & ",値引率 :" & Format(gdecNRitu, "#0.00") & ",を部門マスターに値引率変更登録しました。,担当者:" & CStr(gFrmプリント範囲.glngIni担当者))
                 Next intI
+            Else
+                mtrnOracle.Rollback()
             End If
         End If
 

@@ -43,6 +43,10 @@ Public Class OracleTransaction
     Public Sub Commit()
         mtrn.Commit()
     End Sub
+
+    Public Sub Rollback()
+        mtrn.Rollback()
+    End Sub
 End Class
 
 ''' <summary>

@@ -35,6 +35,18 @@ Public Class ExecuteTests
     End Sub
 
     <Fact>
+    Public Sub AFailedF12IsRolledBackAndTheNextF12Works()
+        Sql("ALTER TABLE S_BUMON ADD CONSTRAINT NOT7 CHECK (NBRITU <> 7)")
+        Try
+            Run(Pick(12, 20), Input("7"), Key(12), Input("5"), Key(12), Key(1))
+        Finally
+            Sql("ALTER TABLE S_BUMON DROP CONSTRAINT NOT7")
+        End Try
+        Assert.Equal("12:5.00:20261215-20261231,20:5.00:20261215-20261231", Changed)
+        Assert.Equal(2, Sql("SELECT * FROM S_BUMON").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub InRangeModeF12ChangesTheRangeAndAnEmptyRangeNothing()
         Run(Pick(), Key(1))
         File.WriteAllText(DefFile, File.ReadAllText(DefFile, Shift_JIS).Replace("部門*:      　 ,0010,", "部門*:      　 ,0001,"), Shift_JIS)

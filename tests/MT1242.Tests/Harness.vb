@@ -71,9 +71,12 @@ Public Module Harness
                     End Sub
                 tmrStep.Start()
             End Sub
+        Dim onError As Threading.ThreadExceptionEventHandler = Sub(sender, e) exErr = If(exErr, e.Exception)
+        AddHandler Application.ThreadException, onError
         tmr.Start()
         Main()
         tmr.Stop()
+        RemoveHandler Application.ThreadException, onError
         If exErr IsNot Nothing Then Throw New Exception("step failed", exErr)
         Assert.True(intNext = steps.Length, "the program ended at step " & intNext)
     End Sub
