@@ -71,7 +71,12 @@ Public Module Harness
                     End Sub
                 tmrStep.Start()
             End Sub
-        Dim onError As Threading.ThreadExceptionEventHandler = Sub(sender, e) exErr = If(exErr, e.Exception)
+        ' An exception the screen raises fails the run as a failed step does.
+        Dim onError As Threading.ThreadExceptionEventHandler =
+            Sub(sender, e)
+                exErr = If(exErr, e.Exception)
+                Application.Exit()
+            End Sub
         AddHandler Application.ThreadException, onError
         tmr.Start()
         Main()
