@@ -13,7 +13,7 @@ Imports Frmプリント範囲
 Public Class mFrmMT1242
 
     ''' <summary>
-    ''' The field starts as a new, unopened connection, so on first load the branch at 116 opens the
+    ''' The field starts as a new, unopened connection, so the first Load opens the
     ''' shared connection and this field is replaced by it.
     ''' </summary>
     Private mcnnmate As New OracleConnection
@@ -27,7 +27,7 @@ Public Class mFrmMT1242
     Private mstr画面定義_File As String = "\INI\MT1242_部門値引率即変更.xml"
     Private mstrXml画面定義_File As String
     ''' <summary>
-    ''' The same Shift_JIS encoding is used to read (364) and write (431) the definition file so the
+    ''' The same Shift_JIS encoding is used to read and write the definition file so the
     ''' Japanese labels round-trip unchanged.
     ''' </summary>
     Private Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
@@ -161,8 +161,8 @@ Public Class mFrmMT1242
 
         gFrmプリント範囲.gobjCommDB = gobjCommDB
 
-        ' gintSTART_Date and gintSTART_Time are overwritten from the local clock at 200, so the
-        ' date defaults at 755 follow the PC clock rather than the database date.
+        ' gintSTART_Date and gintSTART_Time are overwritten from the local clock as Load ends, so
+        ' the date defaults of a new screen follow the PC clock rather than the database date.
         gobjCommDB.pfcGetSysdate()
         gintSTART_Date = gobjCommDB.mintSYSDATE
         gintSTART_Time = gobjCommDB.mintSYSDATE_Time
@@ -198,7 +198,7 @@ Public Class mFrmMT1242
         gintIni下代表示 = gobjCommDB.Xml初期設定.Xml下代表示
         gintIniTotalPage = gobjCommDB.Xml初期設定.XmlTotalPage
 
-        ' The whole command line is split on commas at 547. The first value becomes the processing
+        ' subXml_to_項目Data splits the whole command line on commas. The first value is the processing
         ' type in subCommand_処理.
         mstrCommand = Command()
 
@@ -221,14 +221,14 @@ Public Class mFrmMT1242
         gobj日付管理.mint週開始 = gintIni週開始曜日
         gobj日付管理.mint期首 = gint期首
         gobj日付管理.mint締日 = gint締日
-        ' Produces an eight-digit integer in yyyyMMdd order, shown by 755 as 0000/00/00.
+        ' Produces an eight-digit integer in yyyyMMdd order, shown on a new screen as 0000/00/00.
         gintSTART_Date = CInt(Format(Now, "yyyyMMdd"))
         gintSTART_Time = CInt(Format(Now, "HHmmss"))
 
     End Sub
 
     ''' <summary>
-    ''' The screen's whole life runs inside this handler. ShowDialog at 343 blocks, all work happens
+    ''' The screen's whole life runs inside this handler. ShowDialog at its end blocks, all work is
     ''' in the dialog event handlers wired below, and the host closes when the dialog returns.
     ''' </summary>
     Private Sub FrmMT1242_Shown(sender As System.Object, e As System.EventArgs) Handles Me.Shown
@@ -253,7 +253,7 @@ Public Class mFrmMT1242
             .mstr画面定義_File = mstr画面定義_File
             ReDim .gudtCommandData(gudtCommandData.Length)
             ' Arrays are reference types, so after this assignment the dialog and this form work
-            ' on the same array. Changes made by either side, such as 339, are seen by both.
+            ' on the same array. Changes made by either side, such as the check set below, are seen by both.
             .gudtCommandData = gudtCommandData
             ReDim .gudtチェックボックス項目Data(gudtチェックボックス項目Data.Length)
             .gudtチェックボックス項目Data = gudtチェックボックス項目Data
@@ -350,7 +350,7 @@ Public Class mFrmMT1242
             .CntFP.mcntFPcolBColor(17) = Color.LightGray
             .CntFP.mcntFPcolFColor(17) = Color.Black
 
-            ' Fkey is first copied from the table, drawn once, then overridden at 325. F9 is the
+            ' Fkey is first copied from the table, drawn once, then overridden below. F9 is the
             ' only key here left at its table value of False.
             For intI As Integer = 1 To 24
                 .Fkey(intI) = .CntFP.mcntFPintF_FUNC(intI)
@@ -406,8 +406,8 @@ Public Class mFrmMT1242
     'Xml画面定義
     Private Sub subXml_画面定義_Read()
 
-        ' The relative path at 24 is appended to the startup path. The same relative path is
-        ' passed to the dialog at 220.
+        ' The relative path mstr画面定義_File is appended to the startup path. The same path is
+        ' passed to the dialog in Shown.
         mstrXml画面定義_File = gstrAPL_PATH & mstr画面定義_File
 
         If System.IO.File.Exists(mstrXml画面定義_File) = True Then
@@ -483,7 +483,7 @@ Public Class mFrmMT1242
         mXml画面定義.Xmlラジオ3 = "　Dummy,0,横軸項目    ,820,360,180,250,1,040,030,売上数  ,1,040,055,売上額  ,1,040,080,仕入数  ,1,040,105,仕入額  ,1,040,130,在庫数　,1,040,155,在庫額　        ,1,040,180,粗利益率,1,040,205,粗利益額,"
 
         ' The first seven names of header A are the CSV title row, in the same order as the seven
-        ' data columns written at 1193–1199. Keep the two lists in step.
+        ' data columns written by fncCSV_Write_Item. Keep the two lists in step.
         mXml画面定義.Xml帳票ヘッダーA = "Dummy,分類,分類名称,部門,部門名称,値引率,開始日付,終了日付,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,,"
         mXml画面定義.Xml帳票ヘッダーB = "Dummy,行,商品,部門,名称,売上個数,単価,金額,税区分,,,,,,,,,,,,,,,,,,,,,,,,,,"
         mXml画面定義.Xml帳票ヘッダーC = "Dummy,合計数量,合計金額,入金１,金額１,入金２,金額２,入金３,金額３,入金４,金額４,入金５,金額５,,,,,,,,,,,,,,,,,,,,"
@@ -999,7 +999,7 @@ Public Class mFrmMT1242
 
         If Fnc設定内容_Get() = True Then
             ' The transaction is opened on mcnnmate, which is the same connection object handed to
-            ' gobjBumon at 130. It is then passed to gobjBumon so that every department update in
+            ' gobjBumon in Load. It is then passed to gobjBumon so that every department update in
             ' the loop below runs inside this one transaction. OracleClient commands on a
             ' connection with an open transaction must carry that transaction.
             mtrnOracle = mcnnmate.BeginTransaction
@@ -1078,7 +1078,7 @@ Public Class mFrmMT1242
                 ' at rate 5 logs "部門 :12" and "値引率 :5.00", with both dates in 0000/00/00 form.
                 For intI = 0 To intMaxRecCnt - 1
                     ' The staff number is taken from the dialog's glngIni担当者, not from the global.
-                    ' The global is only updated from the dialog on F1 (1257).
+                    ' The global is only updated from the dialog on F1 (gFrmプリント範囲_Out).
                     gobjCommDB.psbログ出力(gstrPGMID & ",部門 :" & Format(gintBumon(intI), "#0") & ",開始日付 :" & Format(gintS_Date, "0000/00/00") & ",終了日付 :" & Format(gintE_Date, "0000/00/00") & ",値引率 :" & Format(gdecNRitu, "#0.00") & ",を部門マスターに値引率変更登録しました。,担当者:" & CStr(gFrmプリント範囲.glngIni担当者))
                 Next intI
             Else
@@ -1149,11 +1149,11 @@ Public Class mFrmMT1242
                 End Select
             End If
 
-            ' The date boxes hold "yyyy/MM/dd" text as formatted at 755. Removing the slashes
+            ' The date boxes hold "yyyy/MM/dd" text as formatted on a new screen. Removing the slashes
             ' gives the eight-digit yyyyMMdd integer stored on the department row.
             gintS_Date = CInt(Replace(.txt日付From.Text, "/", ""))
             gintE_Date = CInt(Replace(.txt日付To.Text, "/", ""))
-            ' The rate box is limited to 0.00–99.99 with two decimals at 751. CDec keeps those
+            ' The rate box is limited to 0.00–99.99 with two decimals on a new screen. CDec keeps those
             ' decimals, e.g. "5.00" becomes 5.00.
             gdecNRitu = CDec(.txtレポートFrom.Text)
 
@@ -1183,7 +1183,7 @@ Public Class mFrmMT1242
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＣＳＶ書出し"
         ' Setting 1 starts the save dialog in the last used folder. That folder is recorded at
-        ' 1075 only after the whole file was written, and saved to settings at 86.
+        ' below only after the whole file was written, and saved to settings in FormClosed.
         If gintIniCSV_WRITE_Last = 1 Then
             gobjCommDB.mstrCSV_Write_Path = gstrIniCSV_WRITE_PATHLast
         Else
@@ -1395,7 +1395,7 @@ Public Class mFrmMT1242
                     aa = Nothing
                     Call .CntFP.cntsubFP_Disp(1)
                 ' The dialog's staff number is copied to the global before closing, so FormClosed
-                ' writes the current staff member back to the settings at 84.
+                ' writes the current staff member back to the settings.
                 Case 1     'F1:処理終了
                     glngIni担当者 = .glngIni担当者
                     .Close()
