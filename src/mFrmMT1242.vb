@@ -493,9 +493,9 @@ Public Class mFrmMT1242
 
         ' Overwrites any existing file (append False) with the defaults, so the next start reads
         ' them back through the deserialize path.
-        Dim sw_utf8 As New System.IO.StreamWriter(mstrXml画面定義_File, False, Shift_JIS)
-        serializer.Serialize(sw_utf8, mXml画面定義)
-        sw_utf8.Close()
+        Dim swShift_JIS As New System.IO.StreamWriter(mstrXml画面定義_File, False, Shift_JIS)
+        serializer.Serialize(swShift_JIS, mXml画面定義)
+        swShift_JIS.Close()
 
     End Sub
 
