@@ -761,10 +761,10 @@ Public Class mFrmMT1242
     ''' and (2)="A". Extra values are ignored.
     ''' </summary>
     Private Sub subＣｏｍｍａｎｄ項目定義変換処理(ByVal strData() As String)
-        Dim aa As Integer
+        Dim intI As Integer
 
-        For aa = 0 To strData.GetUpperBound(0)
-            Select Case aa
+        For intI = 0 To strData.GetUpperBound(0)
+            Select Case intI
                 Case 0
                     gudtCommandData(1).mstrConnand = strData(0)
                 Case 1
@@ -1268,17 +1268,14 @@ Public Class mFrmMT1242
         Dim strData As String
         strData = ""
 
-        Dim aa As Integer
-        aa = 1
-
         '項目名称のセット
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm1 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm2 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm3 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm4 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm5 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm6 & ","
-        strData = strData & gudt帳票ヘッダー項目Data(aa).mstrHeaderNm7 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm1 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm2 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm3 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm4 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm5 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm6 & ","
+        strData = strData & gudt帳票ヘッダー項目Data(1).mstrHeaderNm7 & ","
 
         'データのセット
         If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strData) = True Then
@@ -1390,9 +1387,9 @@ Public Class mFrmMT1242
 
                 Case 17     'F5:設定
                     '画面表示項目修正処理
-                    Dim aa As New FrmMT1242_設定
-                    aa.ShowDialog()
-                    aa = Nothing
+                    Dim Frm設定 As New FrmMT1242_設定
+                    Frm設定.ShowDialog()
+                    Frm設定 = Nothing
                     Call .CntFP.cntsubFP_Disp(1)
                 ' The dialog's staff number is copied to the global before closing, so FormClosed
                 ' writes the current staff member back to the settings.
