@@ -1031,7 +1031,7 @@ Public Class mFrmMT1242
                         With .mudtBUMON(0)
                             .mintKAISYA = gintIni会社        '会社
                             .mintCD = gintBumon(intI)        '部門コード
-                            .mDECNBRITU = gdecNRitu
+                            .mdecNBRITU = gdecNRitu
                             .mintNBSDATE = gintS_Date
                             .mintNBEDATE = gintE_Date
                             .mintTNMTNO = gintIni端末

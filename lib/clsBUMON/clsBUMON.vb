@@ -4,7 +4,7 @@ Public Class clsBUMON
     Public Structure BUMON
         Dim mintKAISYA As Integer
         Dim mintCD As Integer
-        Dim mDECNBRITU As Decimal
+        Dim mdecNBRITU As Decimal
         Dim mintNBSDATE As Integer
         Dim mintNBEDATE As Integer
         Dim mintTNMTNO As Integer
@@ -34,7 +34,7 @@ Public Class clsBUMON
         With mudtBUMON(0)
             cmd.Parameters.AddWithValue("TNMTNO", .mintTNMTNO)
             cmd.Parameters.AddWithValue("PGMID", .mstrPGMID)
-            If mbln有効(20) Then cmd.Parameters.AddWithValue("NBRITU", .mDECNBRITU)
+            If mbln有効(20) Then cmd.Parameters.AddWithValue("NBRITU", .mdecNBRITU)
             If mbln有効(21) Then cmd.Parameters.AddWithValue("NBSDATE", .mintNBSDATE)
             If mbln有効(22) Then cmd.Parameters.AddWithValue("NBEDATE", .mintNBEDATE)
             cmd.Parameters.AddWithValue("KAISYA", .mintKAISYA)
@@ -61,7 +61,7 @@ Public Class clsBUMON
             cmd.Parameters.AddWithValue("KAISYA", mintKaisya)
             cmd.Parameters.AddWithValue("CD", mintCd)
             cmd.Parameters.AddWithValue("SMODE", intMode)
-            cmd.Parameters.AddWithValue("NBRITU", .mDECNBRITU)
+            cmd.Parameters.AddWithValue("NBRITU", .mdecNBRITU)
             cmd.Parameters.AddWithValue("NBSDATE", .mintNBSDATE)
             cmd.Parameters.AddWithValue("NBEDATE", .mintNBEDATE)
             cmd.Parameters.AddWithValue("TNMTNO", .mintTNMTNO)
