@@ -111,5 +111,5 @@ End Structure
 
 ''' <summary>One value of the command line.</summary>
 Public Structure udtCommandData
-    Dim mstrConnand As String
+    Dim mstrCommand As String
 End Structure
